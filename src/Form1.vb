@@ -292,7 +292,7 @@ Public Class Form1
         playGame()
     End Sub
 
-    Private Sub btn1player_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnModerate.Click
+    Private Sub btnModerate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnModerate.Click
         Me.BoardBox.visible = True
         Me.btnEasy.Visible = False
         Me.btnModerate.Visible = False
@@ -303,7 +303,7 @@ Public Class Form1
         randomize()
     End Sub
 
-    Private Sub btn2Player_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHard.Click
+    Private Sub btnHard_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHard.Click
         Me.BoardBox.visible = True
         Me.btnEasy.Visible = False
         Me.btnModerate.Visible = False
@@ -313,7 +313,7 @@ Public Class Form1
         randomize()
     End Sub
 
-    Private Sub btn0players_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEasy.Click
+    Private Sub btnEasy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEasy.Click
         Me.BoardBox.visible = True
         Me.btnEasy.Visible = False
         Me.btnModerate.Visible = False
