@@ -144,14 +144,14 @@ Public Class Form1
     End Sub
 
     Private Sub randomize()
-        Dim count As New Random
+        Dim generator As New Random
 
         ' The loop runs ChallengeLevel * 5 + 1 times: Easy 6, Moderate 11, Hard 16, Very Hard 26.
         ' Picking the same tile twice cancels out, so the real scramble can be smaller.
         For i As Integer = 0 To ChallengeLevel * 5
             ' Random.Next excludes its upper bound, so rows and columns fall in 0 to 8.
-            Me.intendedPosition(0) = count.Next(0, 9)
-            Me.intendedPosition(1) = count.Next(0, 9)
+            Me.intendedPosition(0) = generator.Next(0, 9)
+            Me.intendedPosition(1) = generator.Next(0, 9)
 
             ' The scramble uses the same moves as a player click. Every board therefore stays
             ' solvable by clicking the same tiles again.
