@@ -269,7 +269,6 @@ Public Class Form1
 
             Else : BoardBox.Controls.Item(i).ForeColor = Color.Black
             End If
-            Dim j As Integer = CInt(BoardBox.Controls.Item(i).Text)
         Next i
     End Sub
 
