@@ -54,9 +54,8 @@ Public Class Form1
 
         Dim i As Integer = 0
         For i = 0 To 80
-            ' Int(i / 9) is the row and i Mod 9 the column. The string "1" converts to the Integer
-            ' 1, so the board starts all red.
-            Me.currentNumberLayout(Int(i / 9), i Mod 9) = "1"
+            ' Int(i / 9) is the row and i Mod 9 the column. A 1 is red, so the board starts all red.
+            Me.currentNumberLayout(Int(i / 9), i Mod 9) = 1
             Me.BoardBox.Controls(i).BackColor = Color.Red
         Next i
         bindGrid()
@@ -348,7 +347,7 @@ Public Class Form1
 
             Dim i As Integer = 0
             For i = 0 To 80
-                Me.currentNumberLayout(Int(i / 9), i Mod 9) = "1"
+                Me.currentNumberLayout(Int(i / 9), i Mod 9) = 1
                 Me.BoardBox.Controls(i).BackColor = Color.Red
             Next i
             bindGrid()
